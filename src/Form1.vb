@@ -17,6 +17,7 @@ Public Class Form1
     Public Function Select_Entity_and_Give_Group_Name(ByVal II As Integer, ByVal tt As String, ByRef t_flag As Boolean)
         Dim ent As New Rhino.Input.Custom.GetObject()
         ent.SetCommandPrompt("Select objects to group-" + tt)
+        ent.GeometryFilter = If(II = 1, ObjectType.Mesh, ObjectType.Curve)
         ' Minimum 1 and maximum 0 mean no upper limit on how many are picked.
         ent.GetMultiple(1, 0)
         If ent.ObjectCount = 0 Then

@@ -26,10 +26,7 @@ Module Host
     Console.Write("Command: ")
     Dim name = Console.ReadLine()
     Dim command = commands.Find(Function(c) c.EnglishName = name)
-    If command Is Nothing Then
-      Console.WriteLine("Unknown command: " & name)
-      Return
-    End If
+    If command Is Nothing Then Console.WriteLine("Unknown command: " & name) : Return
     command.RunCommand(doc, RunMode.Interactive)
     Application.Run(Application.OpenForms(0))
   End Sub

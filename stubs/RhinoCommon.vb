@@ -1,5 +1,5 @@
 ' Stand-in for RhinoCommon, the API of the CAD program that hosts the plug-in: only what src/ calls.
-' A curve is held as the points of its polyline, a mesh as a list of triangles (its points three by three).
+' A curve is held as its polyline's points, a mesh as its triangles' corners, three by three.
 Imports Rhino.DocObjects
 Imports Rhino.Geometry
 
@@ -26,7 +26,7 @@ End Namespace
 Namespace Rhino
 Public Class RhinoDoc
   Public Shared ReadOnly Property ActiveDoc As New RhinoDoc
-  ' The document's objects, numbered from 0 in the order they were added.
+  ' The document's objects, numbered from 0 in the order added.
   Public ReadOnly Property Objects As New ObjectTable
   Public ReadOnly Property Views As New ViewTable
 End Class
@@ -52,6 +52,12 @@ End Class
 End Namespace
 
 Namespace Rhino.DocObjects
+Public Enum ObjectType
+  None
+  Curve
+  Mesh
+End Enum
+
 Public Class RhinoObject
   Public Property Geometry As GeometryBase
 End Class
@@ -71,16 +77,18 @@ Public Class GetObject
   Private prompt As String
   Private ReadOnly picked As New List(Of ObjRef)
   Public Property GroupSelect As Boolean
+  Public Property GeometryFilter As ObjectType
 
   Public Sub SetCommandPrompt(prompt As String)
     Me.prompt = prompt
   End Sub
 
-  ' Reads one console line: the numbers of the picked objects; an empty line or the end of input picks nothing.
+  ' Reads one console line of object numbers, leaving out the kind that GeometryFilter excludes.
   Public Sub GetMultiple(minimumNumber As Integer, maximumNumber As Integer)
     Console.Write(prompt & ": ")
     For Each number In If(Console.ReadLine(), "").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
-      picked.Add(New ObjRef With {.Object = RhinoDoc.ActiveDoc.Objects(CInt(number))})
+      Dim pick = RhinoDoc.ActiveDoc.Objects(CInt(number))
+      If GeometryFilter <> If(TypeOf pick.Geometry Is Mesh, ObjectType.Curve, ObjectType.Mesh) Then picked.Add(New ObjRef With {.Object = pick})
     Next
   End Sub
 
@@ -171,7 +179,7 @@ Public Class Curve
     Return result.Where(Function(polyline) polyline.Count >= 2).ToArray()
   End Function
 
-  ' The point of the first triangle that the line through p along n meets, within tolerance of its edges.
+  ' Where the line through p along n meets the first triangle, within tolerance of its edges.
   Private Shared Function Land(p As Point3d, corners As List(Of Point3d), n As Point3d, tolerance As Double) As Point3d?
     For i = 0 To corners.Count - 3 Step 3
       Dim c = corners.GetRange(i, 3), weights(2) As Double, inside = True

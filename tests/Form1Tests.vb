@@ -55,9 +55,12 @@ Public Class Form1Tests
     Assert.Equal(1, messageBoxes)
   End Sub
 
-  <Fact>
-  Public Sub NoMeshPickedAddsNothingButStillAsksForCurves()
-    ClickTest(vbLf & "1" & vbLf)
+  <Theory>
+  <InlineData(vbLf & "1" & vbLf)>
+  <InlineData("1" & vbLf & "1" & vbLf)>
+  <InlineData("0" & vbLf & "0" & vbLf)>
+  Public Sub NoMeshOrNoCurvePickedAddsNothingButStillAsksForCurves(input As String)
+    ClickTest(input)
     Assert.Equal(3, doc.Objects.Count)
     Assert.Null(Console.In.ReadLine())
     Assert.Equal(0, messageBoxes)
