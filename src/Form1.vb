@@ -45,26 +45,26 @@ Public Class Form1
 
     End Sub
 
-    Public Function obj_to_nurbs_curve2233(ByVal objj As RhinoObject, ByRef cur As NurbsCurve)
+    Public Function obj_to_nurbs_curve(ByVal obj As RhinoObject, ByRef cur As NurbsCurve)
         Dim ty As Type
 
-        ty = objj.Geometry.GetType
+        ty = obj.Geometry.GetType
 
         ' Only an exact type-name match is converted; any other type is duplicated as it is.
         If ty.FullName = "Rhino.Geometry.PolylineCurve" Then
-            Dim polycurve As PolylineCurve = objj.Geometry.Duplicate
-            cur = polycurve.ToNurbsCurve
+            Dim polyline As PolylineCurve = obj.Geometry.Duplicate
+            cur = polyline.ToNurbsCurve
         ElseIf ty.FullName = "Rhino.Geometry.PolyCurve" Then
-            Dim polycurve As PolyCurve = objj.Geometry.Duplicate
+            Dim polycurve As PolyCurve = obj.Geometry.Duplicate
             cur = polycurve.ToNurbsCurve
         ElseIf ty.FullName = "Rhino.Geometry.LineCurve" Then
-            Dim polycurve As LineCurve = objj.Geometry.Duplicate
-            cur = polycurve.ToNurbsCurve
+            Dim line As LineCurve = obj.Geometry.Duplicate
+            cur = line.ToNurbsCurve
         ElseIf ty.FullName = "Rhino.Geometry.ArcCurve" Then
-            Dim polycurve As ArcCurve = objj.Geometry.Duplicate
-            cur = polycurve.ToNurbsCurve
+            Dim arc As ArcCurve = obj.Geometry.Duplicate
+            cur = arc.ToNurbsCurve
         Else
-            cur = objj.Geometry.Duplicate
+            cur = obj.Geometry.Duplicate
         End If
     End Function
 
@@ -90,7 +90,7 @@ Public Class Form1
             Dim rhino_obj As Rhino.DocObjects.RhinoObject
             Dim cur1 As Rhino.Geometry.Curve
             rhino_obj = curve11(no).Object
-            Call obj_to_nurbs_curve2233(rhino_obj, cur1)
+            Call obj_to_nurbs_curve(rhino_obj, cur1)
 
             curves(no) = cur1.Duplicate()
         Next

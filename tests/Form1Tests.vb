@@ -71,7 +71,7 @@ Public Class Form1Tests
     For Each curve As Curve In {New PolylineCurve, New PolyCurve, New LineCurve, New ArcCurve, New NurbsCurve}
       curve.Points.AddRange({New Point3d(1, 2, 3), New Point3d(4, 5, 6)})
       Dim result As NurbsCurve = Nothing
-      Call New Form1().obj_to_nurbs_curve2233(New RhinoObject With {.Geometry = curve}, result)
+      Call New Form1().obj_to_nurbs_curve(New RhinoObject With {.Geometry = curve}, result)
       Assert.IsType(Of NurbsCurve)(result)
       Assert.NotSame(curve, result)
       Assert.Equal(curve.Points, result.Points)
