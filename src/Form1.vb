@@ -14,10 +14,10 @@ Public Class Form1
     ''' <summary>
     ''' Returns nothing; results go to shared fields, which every open Form1 shares and overwrites.
     ''' </summary>
-    Public Function Select_Entity_and_Give_Group_Name(ByVal II As Integer, ByVal tt As String, ByRef t_flag As Boolean)
+    Public Function Select_Entity_and_Give_Group_Name(ByVal kind As Integer, ByVal prompt As String, ByRef t_flag As Boolean)
         Dim ent As New Rhino.Input.Custom.GetObject()
-        ent.SetCommandPrompt("Select objects to group-" + tt)
-        ent.GeometryFilter = If(II = 1, ObjectType.Mesh, ObjectType.Curve)
+        ent.SetCommandPrompt("Select objects to group-" + prompt)
+        ent.GeometryFilter = If(kind = 1, ObjectType.Mesh, ObjectType.Curve)
         ' Minimum 1 and maximum 0 mean no upper limit on how many are picked.
         ent.GetMultiple(1, 0)
         If ent.ObjectCount = 0 Then
@@ -28,10 +28,10 @@ Public Class Form1
             t_flag = True
         End If
         '-----------------------------------------------------------------------------
-        If II = 1 And ent.GroupSelect = True Then
+        If kind = 1 And ent.GroupSelect = True Then
             msh11 = ent.[Object](0)
         End If
-        If II = 2 And ent.GroupSelect = True Then
+        If kind = 2 And ent.GroupSelect = True Then
             cur_num = ent.ObjectCount
             ' ReDim makes ObjectCount + 1 slots, but only the first cur_num are filled and read.
             ReDim curve11(ent.ObjectCount)
