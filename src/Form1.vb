@@ -104,9 +104,9 @@ Public Class Form1
         For i As Integer = 0 To cur_num - 1
 
             ' Tolerance is 0.001 in model units; an empty result adds nothing.
-            Dim cur_11 As Rhino.Geometry.Polyline() = Rhino.Geometry.Curve.ProjectToMesh(curves(i), mesh1, ray_line1, 0.001)
-            For j As Integer = 0 To cur_11.Length - 1
-                Rhino.RhinoDoc.ActiveDoc.Objects.AddCurve(cur_11(j))
+            Dim polylines As Rhino.Geometry.Polyline() = Rhino.Geometry.Curve.ProjectToMesh(curves(i), mesh1, ray_line1, 0.001)
+            For j As Integer = 0 To polylines.Length - 1
+                Rhino.RhinoDoc.ActiveDoc.Objects.AddCurve(polylines(j))
             Next
 
         Next
